@@ -175,6 +175,7 @@ Module ECCom
                 ReDim Z(Npoint)
                 ReDim Nelecon(Nelem)
                 ReDim NNfield(Nelem)
+                ReDim KdrawElem(Nelem)
             ElseIf (LineSep = "TITL") Then
                 TitlMesh = LineInput(fn)
             ElseIf (LineSep = "GRID") Then
