@@ -265,6 +265,7 @@ Module ECCom
         ReDim Gval(i, Npoint)
         ReDim Bx(i, Nelem)
         ReDim By(i, Nelem)
+        ReDim Pval(Nelem)
 
         QTableMax = i  '追加
         ' k does two jobs. When it is 0, one line is dropped before the next tag is read. EVAL
@@ -696,14 +697,13 @@ Module ECCom
                     If (ic = 1) Then
                         If (kk = 0) Then
                             kk = 1
-                            tf1 = Eval(0, kp)
+                            tf1 = Eval(1, kp)
                             tf2 = tf1
-                        Else
-                            For kq = 1 To QTableMax
-                                If (Eval(kq, kp) < tf1) Then tf1 = Eval(kq, kp)
-                                If (Eval(kq, kp) > tf2) Then tf2 = Eval(kq, kp)
-                            Next kq
                         End If
+                        For kq = 1 To QTableMax
+                            If (Eval(kq, kp) < tf1) Then tf1 = Eval(kq, kp)
+                            If (Eval(kq, kp) > tf2) Then tf2 = Eval(kq, kp)
+                        Next kq
                     End If
                 Next kp
             Case 1
