@@ -284,7 +284,6 @@ Public Class ELPos6
         Call ProDraw(gr, fieldstart, fieldend, KE1, KE2)
         Call MeshDraw(gr, KE1, KE2)
         Kprinter = 0
-        gr.Dispose()
 
     End Sub
 
