@@ -542,6 +542,7 @@ Module ECCom
         If (kind > 0) Then
             gr.DrawPolygon(System.Drawing.Pens.Black, pnt)
         End If
+        Brush.Dispose()
     End Sub
     ''' <summary>
     ''' Converts model coordinates to pixels in place. The y axis is flipped because screen y grows
@@ -620,13 +621,11 @@ Module ECCom
                 Next j
             End If
         Next i
-        ' Pixel positions for every node, using XaxisMin, XYscale, Xlower and Yupper set by the
-        ' caller.
+        ' Pixel positions for every node, through XYCalc as for the filled elements.
         For i = 1 To Npoint
-            xm = X(i) - XaxisMin
-            ym = Y(i) - YaxisMin
-            xt(i) = xm * XYscale + Xlower
-            yt(i) = Yupper - ym * XYscale * Cfix
+            xt(i) = X(i)
+            yt(i) = Y(i)
+            XYCalc(xt(i), yt(i))
         Next i
         For i = 1 To Npoint
             kf = 1
@@ -636,6 +635,7 @@ Module ECCom
                 kf = kf + 2
             Loop
         Next i
+        pen.Dispose()
     End Sub
     ''' <summary>
     ''' Sets ic to 1 when (i1, i2) and (j1, j2) name the same pair in either order. For example, (3,
@@ -740,9 +740,9 @@ Module ECCom
                 For al = 1 To QTableMax
                     For kp = 1 To Npoint
                         ' A node touched by no included element divides 0 by 0 and gets NaN, which
-                        ' never wins a later comparison.
+                        ' seeds no limit and never wins a comparison.
                         Gval(al, kp) = (KKnumsort(al, kp) / Knumsort(kp))
-                        If (kk = 0) Then
+                        If (kk = 0 And Knumsort(kp) > 0) Then
                             kk = 1
                             tf1 = Gval(al, kp)
                             tf2 = tf1
@@ -781,7 +781,7 @@ Module ECCom
                 For al = 1 To QTableMax
                     For kp = 1 To Npoint
                         Gval(al, kp) = (KKnumsort(al, kp) / Knumsort(kp))
-                        If (kk = 0) Then
+                        If (kk = 0 And Knumsort(kp) > 0) Then
                             kk = 1
                             tf1 = Gval(al, kp)
                             tf2 = tf1
@@ -820,7 +820,7 @@ Module ECCom
                 For al = 1 To QTableMax
                     For kp = 1 To Npoint
                         Gval(al, kp) = (KKnumsort(al, kp) / Knumsort(kp))
-                        If (kk = 0) Then
+                        If (kk = 0 And Knumsort(kp) > 0) Then
                             kk = 1
                             tf1 = Gval(al, kp)
                             tf2 = tf1

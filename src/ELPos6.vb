@@ -28,6 +28,7 @@ Public Class ELPos6
         For xf = 1 To Nelem
             KdrawElem(xf) = 1
         Next xf
+        gr.Dispose()
 
     End Sub
 
@@ -107,9 +108,6 @@ Public Class ELPos6
         Dim xy2 As Single
         spen = New Pen(Color.Black)
         'メッシュの縮尺計算
-        Dim xyscale1 As Single
-        ' This is the vertical scale. For example, XYscale 2 and Cfix 1.5 give 3 pixels per unit.
-        xyscale1 = XYscale * Cfix
 
         'メッシュ描画
         For iel = k1 To k2
@@ -124,20 +122,16 @@ Public Class ELPos6
                 ' The walk starts at the last corner, so the first line drawn closes the polygon
                 ' back to node 1. Type 204 has four corners and every other type has three.
                 ip = KnumPR(NNelem(iel, kel1))
-                px = X(ip) - XaxisMin
-                py = Y(ip) - YaxisMin
-                ' For example, X = 12, XaxisMin = 2, XYscale = 5 and Xlower = 40 give x = 90.
-                xx1 = px * XYscale + Xlower
-                ' Screen y grows downward, so the height is subtracted from Yupper. Vertical
-                ' distances are also stretched by Cfix.
-                xy1 = Yupper - py * xyscale1
+                xx1 = X(ip)
+                xy1 = Y(ip)
+                ' XYCalc maps the corners to pixels as it does for ProDraw's fill.
+                XYCalc(xx1, xy1)
                 For j = 1 To kel1 Step 1
                     je = KnumPR(NNelem(iel, j))
-                    px = X(je) - XaxisMin
-                    py = Y(je) - YaxisMin
+                    xx2 = X(je)
+                    xy2 = Y(je)
                     '要素の描画（2次元）座標変換
-                    xx2 = px * XYscale + Xlower
-                    xy2 = Yupper - py * xyscale1
+                    XYCalc(xx2, xy2)
                     gr.DrawLine(spen, xx1, xy1, xx2, xy2)
                     xx1 = xx2
                     xy1 = xy2
@@ -145,6 +139,7 @@ Public Class ELPos6
             End If
 
         Next iel
+        spen.Dispose()
 
     End Sub
 
@@ -194,9 +189,9 @@ Public Class ELPos6
                     Xdraw(j) = px
                     Ydraw(j) = py
                 Next j
-                ' NNfield is read as a 1-based level, so level 1 maps to contnum(0). contnum has
-                ' Nfield+1 slots, so each NNfield must lie between 1 and Nfield+1.
-                contlevel = NNfield(iel) - 1    '2006.0126
+                ' The lowest level in k1..k2 maps to contnum(0) and the highest to contnum(kdot),
+                ' so a zoom spreads the colours over the levels it holds.
+                contlevel = NNfield(iel) - fieldstart    '2006.0126
                 Call ColorSet(contnum(contlevel), color1)
                 Call PaintExe(gr, kel1, color1, 0)
             End If
@@ -284,6 +279,8 @@ Public Class ELPos6
         Call ProDraw(gr, fieldstart, fieldend, KE1, KE2)
         Call MeshDraw(gr, KE1, KE2)
         Kprinter = 0
+        poth.Dispose()
+        shatch.Dispose()
 
     End Sub
 
@@ -299,6 +296,9 @@ Public Class ELPos6
 
         Xmouse(1) = Xmb
         Ymouse(1) = Ymb
+        ' Both corners start here, so a click without a drag gives a box of this one point.
+        Xmouse(2) = Xmb
+        Ymouse(2) = Ymb
     End Sub
 
     Private Sub PictureBox1_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseMove
@@ -447,6 +447,7 @@ Public Class ELPos6
         cpen = New Pen(Color.Gray, 2)
         cpen.DashStyle = Drawing2D.DashStyle.Dot
         gr.DrawRectangle(cpen, XYfocus)
+        cpen.Dispose()
         gr.Dispose()
     End Sub
 

@@ -81,6 +81,13 @@ Public Class ResultTests
         tValueCheck(tf1, tf2)
         Assert.Equal(0.2F, Gval(1, KnumPR(30)), 5)
 
+        ' With field 2 alone coupled, node 10 (index 1, field 1 only) has no mean and seeds no limit.
+        WorkCount = 1
+        WorkTable = {0, 2}
+        tValueCheck(tf1, tf2)
+        Assert.Equal(0.3F, tf1)
+        Assert.Equal(1.3F, tf2)
+
         Ksort = 6
         tValueCheck(tf1, tf2)
         Assert.Equal(15.0F, tf1)

@@ -67,6 +67,8 @@ Public Class ScreenTests
         Dim x, y As Single
         Centre(ElementOf(1), x, y)
         Dim fieldOne = ColourAt(bmp, x, y)
+        Centre(ElementOf(3), x, y)
+        Dim fieldThree = ColourAt(bmp, x, y).ToArgb()
 
         ' A box around x 4..6, which is field 3.
         Drag(3.9F, 3.1F, 6.1F, -0.1F)
@@ -86,6 +88,19 @@ Public Class ScreenTests
         Drag(4.2F, 3.08F, 5.8F, 3.02F)
         Assert.True(KE1 < 1)
         Assert.Equal(marks, KdrawElem)
+
+        ' A click without a drag makes a box of the clicked point alone.
+        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+            Invoke(result.PictureBox1, {New MouseEventArgs(MouseButtons.Left, 1, 200, 150, 0)})
+        Assert.Equal(200.0F, Xmouse(2))
+        Assert.Equal(150.0F, Ymouse(2))
+
+        ' A box over the bottom row of fields 2 and 3: the colours spread over those two fields,
+        ' so field 3 keeps the top colour.
+        result.Button1.PerformClick()
+        Drag(1.9F, 1.1F, 6.1F, -0.1F)
+        Assert.Equal(3, KE1)
+        Assert.Equal(fieldThree, ColourAt(Paint(result), x, y).ToArgb())
     End Sub
 
     <Fact>
