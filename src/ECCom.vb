@@ -567,7 +567,6 @@ Module ECCom
     Sub OutlineDraw(ByRef gr As System.Drawing.Graphics, ByVal k1 As Integer, ByVal k2 As Integer)
         Dim i As Integer, j As Integer, k As Integer, l As Integer, m As Integer, n As Integer, kf As Integer, ip As Integer, iq As Integer, pp, iring As Integer
         Dim kri As Integer, kre As Integer
-        Dim xm, ym As Single
         ' For each lower node index, odd columns hold the other node of an edge and even columns
         ' hold the field of the element that first added it. All 50 pairs fit in columns 1 to 100,
         ' but a scan with all 50 filled reads column 101 and throws.

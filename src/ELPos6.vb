@@ -85,8 +85,6 @@ Public Class ELPos6
 
     Private Sub MeshDraw(ByRef gr As Graphics, ByVal k1 As Integer, ByVal k2 As Integer)
         '作図実行サブルーチン
-        Dim px As Single
-        Dim py As Single
         Dim ip As Integer
         Dim j As Integer
         Dim je As Integer
