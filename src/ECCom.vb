@@ -179,7 +179,7 @@ Module ECCom
             ElseIf (LineSep = "TITL") Then
                 TitlMesh = LineInput(fn)
             ElseIf (LineSep = "GRID") Then
-                Dim i As Integer, j As Integer
+                Dim i As Integer
                 Dim l As Integer
                 ' i is a running index, separate from the node number l, which is kept in
                 ' KnumPoint.
@@ -315,7 +315,7 @@ Module ECCom
     ''' </summary>
     Sub ReFiReTemp(ByVal file As String)
         Dim Line As String, LineSep As String, fn As Integer
-        Dim i As Integer, j As Integer, k As Integer, l As Integer
+        Dim i As Integer, j As Integer
         fn = FreeFile()
         FileOpen(fn, file, OpenMode.Input)
         ' 例えば temp.fem が無い場合も起こりうるので
@@ -466,7 +466,7 @@ Module ECCom
     Sub AxisCheck(ByVal k1 As Integer, ByVal k2 As Integer, _
                      ByRef xmin As Single, ByRef xmax As Single, _
                       ByRef ymin As Single, ByRef ymax As Single)
-        Dim kind As Integer, i As Integer, j As Integer, k As Integer, l As Integer
+        Dim i As Integer, j As Integer, k As Integer, l As Integer
         Dim kn As Integer = 0
         For k = k1 To k2
             If (KdrawElem(k) = 1) Then
@@ -565,7 +565,7 @@ Module ECCom
     ''' same field.
     ''' </summary>
     Sub OutlineDraw(ByRef gr As System.Drawing.Graphics, ByVal k1 As Integer, ByVal k2 As Integer)
-        Dim i As Integer, j As Integer, k As Integer, l As Integer, m As Integer, n As Integer, kf As Integer, ip As Integer, iq As Integer, pp, iring As Integer
+        Dim i As Integer, j As Integer, m As Integer, n As Integer, kf As Integer, iq As Integer, iring As Integer
         Dim kri As Integer, kre As Integer
         ' For each lower node index, odd columns hold the other node of an edge and even columns
         ' hold the field of the element that first added it. All 50 pairs fit in columns 1 to 100,
@@ -680,7 +680,7 @@ Module ECCom
     ''' averages. Cases 1 and 5 leave the range unchanged.
     ''' </summary>
     Sub tValueCheck(ByRef tf1 As Single, ByRef tf2 As Single)
-        Dim kp, kq, ks, Icheck, kf, kk, ic, al As Integer
+        Dim kp, kq, ks, kf, kk, ic, al As Integer
         kk = 0
         Select Case Ksort
             Case 0

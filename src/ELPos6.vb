@@ -11,8 +11,6 @@ Public Class ELPos6
 
     Private Sub ELPos6_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.DesktopLocation = New Point(50, 0)
-        Dim gr As Graphics
-        gr = PictureBox1.CreateGraphics()
 
         Dim message As String
         Dim xf As Integer
@@ -28,7 +26,6 @@ Public Class ELPos6
         For xf = 1 To Nelem
             KdrawElem(xf) = 1
         Next xf
-        gr.Dispose()
 
     End Sub
 
@@ -88,24 +85,14 @@ Public Class ELPos6
         Dim ip As Integer
         Dim j As Integer
         Dim je As Integer
-        Dim element(Nelem, 4) As Integer
-        Dim sindex As Drawing.Drawing2D.HatchStyle
-        Dim shatch As Drawing.Drawing2D.HatchBrush
-        Dim color1 As Drawing.Color
-        Dim color2 As Drawing.Color
         Dim spen As Pen
-        Dim lx As Single
-        Dim ly As Single
-        Dim kp As Integer
         Dim iel As Integer
         Dim kel1 As Integer
-        Dim kel2 As Integer
         Dim xx1 As Single
         Dim xx2 As Single
         Dim xy1 As Single
         Dim xy2 As Single
         spen = New Pen(Color.Black)
-        'メッシュの縮尺計算
 
         'メッシュ描画
         For iel = k1 To k2
@@ -146,10 +133,7 @@ Public Class ELPos6
         Dim ip As Integer
         Dim j As Integer
         Dim color1 As Drawing.Color
-        Dim color2 As Drawing.Color
         Dim kdot As Integer
-        Dim kindex As Integer
-        Dim fml As Integer
         Dim contnum(Nfield) As Single
         Dim contlevel As Integer
         Dim px As Single
@@ -244,9 +228,6 @@ Public Class ELPos6
         Dim fieldstart As Integer
         Dim poth As Font = New Drawing.Font("arial", 10)
         gr = e.Graphics
-        '周期に使う塗りつぶしパターン，前景色，背景色
-        Dim shatch As Drawing.Drawing2D.HatchBrush
-        shatch = New Drawing.Drawing2D.HatchBrush(Drawing.Drawing2D.HatchStyle.Cross, Color.Black, Color.Black)
 
         gr.Clear(Color.White)
         Dim mess As String
@@ -278,7 +259,6 @@ Public Class ELPos6
         Call MeshDraw(gr, KE1, KE2)
         Kprinter = 0
         poth.Dispose()
-        shatch.Dispose()
 
     End Sub
 
@@ -432,7 +412,6 @@ Public Class ELPos6
     ''' </summary>
     Private Sub DrawFocusRect(ByVal kind As Integer)
         '注目マーク
-        Dim autobrush As Drawing.Drawing2D.HatchBrush
         Dim cpen As Pen
         Dim gr As Graphics
         If kind = 0 Then
@@ -476,7 +455,6 @@ Public Class ELPos6
 
         TitleChangeFlg = 6
 
-        ff = New ELPos7()
         ff.Show()
         Me.Close()
 
