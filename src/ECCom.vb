@@ -193,7 +193,7 @@ Module ECCom
                     Input(fn, X(i))
                     Input(fn, Y(i))
                     Input(fn, Z(i))
-                    i += +1
+                    i += 1
                     Input(fn, l)
                 Loop Until l <= 0
             ElseIf (LineSep = "CONC") Then
@@ -219,7 +219,7 @@ Module ECCom
                         Next j
                         Input(fn, k)
                     End If
-                    i += +1
+                    i += 1
                     Input(fn, l)
                 Loop Until l <= 0
             End If
@@ -296,7 +296,7 @@ Module ECCom
                     Input(fn, Pval(j))
                     Input(fn, j)
                 Loop
-                l += +1
+                l += 1
                 k = 0
             ElseIf (LineSep = "GVAL") Then
                 Input(fn, j)
@@ -395,7 +395,7 @@ Module ECCom
         Do
             tfnum = 10 ^ figure
             tfrac = tf * tfnum
-            figure += +1
+            figure += 1
         Loop Until (Int(tfrac) > 0)
     End Sub
     ''' <summary>
@@ -661,7 +661,7 @@ Module ECCom
     ''' </summary>
     Sub ColorSet(ByVal kdiv As Integer, ByRef colorx As System.Drawing.Color)
         Dim kx As Integer
-        Select Case CInt(Int(kdiv / 128))
+        Select Case Int(kdiv / 128)
             Case 3
                 kx = kdiv - 384
                 colorx = System.Drawing.Color.FromArgb(255, 255 - 2 * kx, 0)

@@ -152,7 +152,7 @@ Public Class ELPos6
         For j = 0 To kdot Step 1
             ' This spreads the levels evenly over 0..511. For example, kdot = 4 gives 0, 127.75,
             ' 255.5, 383.25 and 511.
-            contnum(j) = CSng(511.0# * j / kdot)
+            contnum(j) = 511.0# * j / kdot
             Call ColorSet(contnum(j), color1)
         Next j
 
