@@ -877,19 +877,19 @@ Module ECCom
         Dim kp, kq, kp1 As Integer
         Dim kf As Integer = 0, ks As Integer = 0, xf1, xf2 As Single
         Dim Elemp(Nelem) As Integer
-        Dim kr, Nbegin As Integer   'Add 5th-Mar-2011
-        Dim Nfini, Nlast As Integer
+        Dim kr, Nnode As Integer   'Add 5th-Mar-2011
+        Dim Nfirst, Nlast As Integer
         For kp = 1 To Nelem
             ' Snapshot taken before any change so the marks can be restored when nothing is
             ' selected.
             Elemp(kp) = KdrawElem(kp)
             If (KdrawElem(kp) > 0) Then  'Add 5th-Mar-2011
                 If (Nelecon(kp) = 203) Then
-                    Nbegin = 3
+                    Nnode = 3
                 ElseIf (Nelecon(kp) = 204) Then
-                    Nbegin = 4
+                    Nnode = 4
                 End If
-                For kq = 1 To Nbegin
+                For kq = 1 To Nnode
                     kp1 = NNelem(kp, kq)
                     kr = KnumPR(kp1)
                     xf1 = X(kr) - Xmouse(1)
@@ -903,15 +903,15 @@ Module ECCom
                         If (xf1 >= 0 And xf2 <= 0) Then
                             ' An element counts only once its last node passes. The first node
                             ' that falls outside clears its mark.
-                            If (kq = Nbegin) Then
+                            If (kq = Nnode) Then
                                 KdrawElem(kp) = 1  ' change 5th-Mar-2011
                                 If (ks = 0) Then
                                     ks = 1
-                                    Nfini = kp
+                                    Nfirst = kp
                                     Nlast = kp
                                 Else
-                                    If (kp < Nfini) Then
-                                        Nfini = kp
+                                    If (kp < Nfirst) Then
+                                        Nfirst = kp
                                     ElseIf (kp > Nlast) Then
                                         Nlast = kp
                                     End If
@@ -928,7 +928,7 @@ Module ECCom
                 Next kq
             End If
         Next kp
-        k1 = Nfini
+        k1 = Nfirst
         k2 = Nlast
         ' With no element in the box, k1 and k2 come back 0 and all marks are restored.
         If (k1 = 0) Then

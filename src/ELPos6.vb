@@ -226,14 +226,14 @@ Public Class ELPos6
         Dim dy As Single
         Dim fieldend As Integer
         Dim fieldstart As Integer
-        Dim poth As Font = New Drawing.Font("arial", 10)
+        Dim titleFont As Font = New Drawing.Font("arial", 10)
         gr = e.Graphics
 
         gr.Clear(Color.White)
         Dim mess As String
 
         mess = "モデルタイトル：" & TitlMesh
-        gr.DrawString(mess, poth, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Top)
+        gr.DrawString(mess, titleFont, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Top)
 
         ' The print area is offset by the page margins and sized from the on-screen box. The extra
         ' 45 at the top leaves room for the title line.
@@ -258,7 +258,7 @@ Public Class ELPos6
         Call ProDraw(gr, fieldstart, fieldend, KE1, KE2)
         Call MeshDraw(gr, KE1, KE2)
         Kprinter = 0
-        poth.Dispose()
+        titleFont.Dispose()
 
     End Sub
 
